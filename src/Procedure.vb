@@ -1,6 +1,6 @@
 Imports System.IO
 Imports System.Data.OleDb
-Imports Amica.Data
+Imports Lanterex.Data
 
 ''' <summary>
 ''' Shared helpers, plus one group of routines per kind of record. The routines ending in Hs read

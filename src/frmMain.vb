@@ -287,37 +287,37 @@ Public Class frmMain
                     Case "DATI GENERALI AZIENDA"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaDatiAziendaLanterex(Me.lvwElencoDati)
+                        Call CaricaDatiAziendaAmica(Me.lvwElencoDati)
 
                     Case "ELENCO CLIENTI"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaClientiLanterex(Me.lvwElencoDati)
+                        Call CaricaClientiAmica(Me.lvwElencoDati)
 
                     Case "ELENCO FORNITORI"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaFornitoriLanterex(Me.lvwElencoDati)
+                        Call CaricaFornitoriAmica(Me.lvwElencoDati)
 
                     Case "ELENCO AZIENDE"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaAziendeClientiLanterex(Me.lvwElencoDati)
+                        Call CaricaAziendeClientiAmica(Me.lvwElencoDati)
 
                     Case "ELENCO ARTICOLI"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaArticoliLanterex(Me.lvwElencoDati)
+                        Call CaricaArticoliAmica(Me.lvwElencoDati)
 
                     Case "PRIMA NOTA"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaPrimaNotaLanterex(Me.lvwElencoDati)
+                        Call CaricaPrimaNotaAmica(Me.lvwElencoDati)
 
                     Case "NAZIONI"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaNazioniLanterex(Me.lvwElencoDati)
+                        Call CaricaNazioniAmica(Me.lvwElencoDati)
 
                     Case "ATTIVITÀ"
 
@@ -327,17 +327,17 @@ Public Class frmMain
                     Case "CATEGORIE MERCEOLOGICHE"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaCategorieMerceLanterex(Me.lvwElencoDati)
+                        Call CaricaCategorieMerceAmica(Me.lvwElencoDati)
 
                     Case "TIPO PAGAMENTO"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaModPagamentoLanterex(Me.lvwElencoDati)
+                        Call CaricaModPagamentoAmica(Me.lvwElencoDati)
 
                     Case "MAGAZZINI"
 
                         ' Carica i dati nella listview caso di import del gestionale Lanterex verso Hs3
-                        Call CaricaMagazziniLanterex(Me.lvwElencoDati)
+                        Call CaricaMagazziniAmica(Me.lvwElencoDati)
 
                 End Select
 
@@ -437,43 +437,43 @@ Public Class frmMain
                     Case "DATI GENERALI AZIENDA"
 
                         ' esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaDatiAziendaLanterex(Me.lvwElencoDati)
+                        Call ImportaDatiAziendaAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "ELENCO CLIENTI"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaClientiLanterex(Me.lvwElencoDati)
+                        Call ImportaClientiAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "ELENCO FORNITORI"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaFornitoriLanterex(Me.lvwElencoDati)
+                        Call ImportaFornitoriAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "ELENCO AZIENDE"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaAziendeClientiLanterex(Me.lvwElencoDati)
+                        Call ImportaAziendeClientiAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "ELENCO ARTICOLI"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaArticoliLanterex(Me.lvwElencoDati)
+                        Call ImportaArticoliAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "PRIMA NOTA"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaPrimaNotaLanterex(Me.lvwElencoDati)
+                        Call ImportaPrimaNotaAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "NAZIONI"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaNazioniLanterex(Me.lvwElencoDati)
+                        Call ImportaNazioniAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "ATTIVITÀ"
@@ -485,19 +485,19 @@ Public Class frmMain
                     Case "CATEGORIE MERCEOLOGICHE"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaCategorieMerceLanterex(Me.lvwElencoDati)
+                        Call ImportaCategorieMerceAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "TIPO PAGAMENTO"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaModPagamentoLanterex(Me.lvwElencoDati)
+                        Call ImportaModPagamentoAmica(Me.lvwElencoDati)
                         Exit Sub
 
                     Case "MAGAZZINI"
 
                         ' Esportazione del gestionale Lanterex verso Hs3
-                        Call ImportaMagazziniLanterex(Me.lvwElencoDati)
+                        Call ImportaMagazziniAmica(Me.lvwElencoDati)
                         Exit Sub
 
                 End Select
