@@ -91,10 +91,14 @@ Public NotInheritable Class Programma
     End Function
 
     ''' <summary>
-    ''' Opens the window, loads the first company (which lists the data type) and checks every row.
+    ''' Opens the window, runs locali on the local database, loads the first company (which lists
+    ''' the data type) and checks every row.
     ''' </summary>
-    Public Shared Function Elenca(ByVal operazione As String, ByVal tipoDati As String) As frmMain
+    Public Shared Function Elenca(ByVal operazione As String, ByVal tipoDati As String, ParamArray ByVal locali As String()) As frmMain
         Dim finestra As frmMain = Apri(operazione, tipoDati)
+        For Each testo As String In locali
+            Sql(testo)
+        Next
         Esegui(Sub()
                    finestra.cmdCaricaAzienda.PerformClick()
                    finestra.cmdSelezionaTutto.PerformClick()
