@@ -64,8 +64,9 @@ Public Class DataProvider
     Private Function Read(ByVal file As String) As DataSet
         Dim window As Form = Nothing
         If ShouldShowLoadingDialog Then
-            window = New Form With {.Text = "Caricamento dati in corso...", .ClientSize = New Size(280, 0),
+            window = New Form With {.Text = "Caricamento dati in corso...", .ClientSize = New Size(280, 40),
                 .StartPosition = FormStartPosition.CenterScreen, .ControlBox = False, .ShowInTaskbar = False}
+            window.Controls.Add(New Label With {.Text = window.Text, .Dock = DockStyle.Fill, .TextAlign = ContentAlignment.MiddleCenter})
             window.Show()
             window.Refresh()
         End If

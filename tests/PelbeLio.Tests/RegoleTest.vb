@@ -59,4 +59,22 @@ Public Class RegoleTest
         Assert.Empty(Sql("SELECT Id FROM Clienti"))
     End Sub
 
+    <Fact>
+    Public Sub UnCodiceNonNumericoSegnalaLErroreEAggiungeIlCliente()
+        Dim f As frmMain = Elenca("Importa", "Elenco clienti")
+        Esegui(Sub() f.lvwElencoDati.Items(0).Text = "C-01")
+        Dim messaggi As String = Trasferisci(f)
+        Assert.EndsWith(" / " & String.Format(Fatto, 2, 0), messaggi)
+        Assert.Equal({"Rossi Mario", "Dell'Orto S.p.A."}, Sql("SELECT Cognome FROM Clienti"))
+    End Sub
+
+    <Fact>
+    Public Sub UnaScritturaFallitaVieneSegnalataESiProsegue()
+        Dim f As frmMain = Elenca("Importa", "Elenco fornitori", "DROP TABLE Fornitori")
+        Dim messaggi As String() = Trasferisci(f).Split({" / "}, StringSplitOptions.None)
+        Assert.Equal(5, messaggi.Length)
+        Assert.All(messaggi.Take(4), Sub(m) Assert.Contains("Fornitori", m))
+        Assert.Equal(String.Format(Fatto, 2, 0), messaggi(4))
+    End Sub
+
 End Class
