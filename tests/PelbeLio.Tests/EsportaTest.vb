@@ -8,8 +8,6 @@ Imports PelbeLio.Tests.Programma
 ''' </summary>
 Public Class EsportaTest
 
-    Private Const Fatto As String = "Aggiornamento dati completato con succeso! {0} elementi aggiunti; {1} elementi aggiornati."
-
     <Fact>
     Public Sub DatiGeneraliAzienda()
         Dim f As frmMain = Elenca("Esporta", "Dati generali azienda",

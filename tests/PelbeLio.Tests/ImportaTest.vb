@@ -7,8 +7,6 @@ Imports PelbeLio.Tests.Programma
 ''' </summary>
 Public Class ImportaTest
 
-    Private Const Fatto As String = "Aggiornamento dati completato con succeso! {0} elementi aggiunti; {1} elementi aggiornati."
-
     <Fact>
     Public Sub DatiGeneraliAzienda()
         Dim f As frmMain = Elenca("Importa", "Dati generali azienda")

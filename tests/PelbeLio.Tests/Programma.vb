@@ -18,6 +18,10 @@ Public NotInheritable Class Programma
     Public Shared ReadOnly Cartella As String = AppDomain.CurrentDomain.BaseDirectory
     Public Shared ReadOnly Database As String = Path.Combine(Cartella, "Hs3.db")
     Public Shared ReadOnly Messaggi As New List(Of String)
+    ''' <summary>
+    ''' The closing message of every transfer, with the counts of added and updated rows.
+    ''' </summary>
+    Public Const Fatto As String = "Aggiornamento dati completato con succeso! {0} elementi aggiunti; {1} elementi aggiornati."
     Private Shared ReadOnly lavori As New BlockingCollection(Of Action)
 
     Shared Sub New()

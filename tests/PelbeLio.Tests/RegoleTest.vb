@@ -7,8 +7,6 @@ Imports PelbeLio.Tests.Programma
 ''' </summary>
 Public Class RegoleTest
 
-    Private Const Fatto As String = "Aggiornamento dati completato con succeso! {0} elementi aggiunti; {1} elementi aggiornati."
-
     <Theory>
     <InlineData("Elenco clienti", "Clienti", 2, "Indirizzo")>
     <InlineData("Elenco articoli", "Articoli", 1, "Descrizione")>
