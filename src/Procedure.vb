@@ -227,6 +227,7 @@ Module Procedure
     Public Sub InserisciDati(ByVal tabella As String, ByVal val As String)
         Dim cn As New OleDbConnection(ConnString)
         val = FormattaApici(val)
+        tr = Nothing
         Try
             cn.Open()
             tr = cn.BeginTransaction(IsolationLevel.ReadCommitted)
@@ -235,7 +236,7 @@ Module Procedure
             Dim i As Integer = cmd.ExecuteNonQuery()
             tr.Commit()
         Catch ex As Exception
-            tr.Rollback()
+            If tr IsNot Nothing Then tr.Rollback()
             MessageBox.Show(ex.Message, NOME_PRODOTTO, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             cn.Close()
@@ -275,7 +276,7 @@ Module Procedure
                 tr.Commit()
             End If
         Catch ex As Exception
-            tr.Rollback()
+            If tr IsNot Nothing Then tr.Rollback()
             MessageBox.Show(ex.Message, NOME_PRODOTTO, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             cn.Close()
@@ -283,16 +284,15 @@ Module Procedure
     End Sub
     ''' <summary>
     ''' Reads the whole file into a byte array. A missing, locked or unreadable file shows a message
-    ''' and returns Nothing. This FileStream constructor opens for both reading and writing, so a
-    ''' read-only file also lands in the Catch. A zero-length file gives an empty array, since the
-    ''' ReDim upper bound is -1.
+    ''' and returns Nothing. The file is opened for reading only, so a read-only file is read too.
+    ''' A zero-length file gives an empty array, since the ReDim upper bound is -1.
     ''' </summary>
     Public Function CreaStream(ByVal percorsoFile As String) As Byte()
         Dim fs As FileStream
         Dim byt As Byte()
 
         Try
-            fs = New FileStream(percorsoFile, FileMode.Open)
+            fs = New FileStream(percorsoFile, FileMode.Open, FileAccess.Read)
             ' CInt limits the file to Integer.MaxValue bytes; a larger length overflows here and
             ' the function returns Nothing.
             ReDim byt(CInt(fs.Length) - 1)
@@ -2019,7 +2019,7 @@ Module Procedure
         End Try
     End Sub
     ''' <summary>
-    ''' Matched by Nome. Besides the name, only IsRiBa is written.
+    ''' Matched by Nome. Besides the name, only IsRiBa is written, on new rows.
     ''' </summary>
     Public Sub EsportaModPagamentoHs(ByVal lvwElenco As ListView)
         Dim txt As String
@@ -2059,9 +2059,9 @@ Module Procedure
                     With drv
                         .BeginEdit()
                         .Item("Nome") = lvwElenco.Items.Item(riga).Text
-                        ' Set on new and existing rows alike, so an existing payment method
-                        ' flagged IsRiBa loses the flag on export.
-                        .Item("IsRiBa") = False
+                        ' Set on new rows only, so an existing payment method keeps its IsRiBa
+                        ' flag on export.
+                        If cerca = -1 Then .Item("IsRiBa") = False
                         .EndEdit()
                     End With
                 End If
@@ -2249,6 +2249,7 @@ Module Procedure
     ''' </summary>
     Public Sub InserisciDatiPrimaNota(ByVal tabella As String, ByVal data As String, ByVal descrizione As String, ByVal entrataCassa As String, ByVal uscitaCassa As String, ByVal versamentoBanca As String, ByVal prelievoBanca As String, ByVal entrateVarie As String, ByVal usciteVarie As String)
         Dim cn As New OleDbConnection(ConnString)
+        tr = Nothing
         Try
             cn.Open()
 
@@ -2270,7 +2271,7 @@ Module Procedure
             Dim i As Integer = cmd.ExecuteNonQuery()
             tr.Commit()
         Catch ex As Exception
-            tr.Rollback()
+            If tr IsNot Nothing Then tr.Rollback()
             MessageBox.Show(ex.Message, NOME_PRODOTTO, MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             cn.Close()
@@ -2532,23 +2533,23 @@ Module Procedure
                         ' both sides.
                         .Item("ImportoEntrata") = VALORE_ZERO
                         .Item("ImportoUscita") = VALORE_ZERO
-                        ' Only the first amount column that is neither empty nor VALORE_ZERO is
-                        ' exported, so the six amount columns collapse into two. Columns 2, 4 and
-                        ' 6 go to ImportoEntrata; columns 3, 5 and 7 go to ImportoUscita. For
-                        ' example, columns 2 to 7 reading "0,00", "25,00", "", "", "", "" give
-                        ' ImportoEntrata "0,00" and ImportoUscita "25,00". Any later non-zero
-                        ' column in the same row is dropped. The zero test compares text: "0,00"
-                        ' is skipped, but "0.00" or "0" counts as an amount.
+                        ' ImportoEntrata takes the first of columns 2, 4 and 6 that is neither
+                        ' empty nor VALORE_ZERO; ImportoUscita takes the first such of columns 3,
+                        ' 5 and 7. For example, columns 2 to 7 reading "0,00", "25,00", "", "",
+                        ' "", "" give ImportoEntrata "0,00" and ImportoUscita "25,00". A later
+                        ' non-zero column on the same side is dropped. The zero test compares
+                        ' text: "0,00" is skipped, but "0.00" or "0" counts as an amount.
                         If lvwElenco.Items.Item(riga).SubItems(2).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(2).Text <> String.Empty Then
                             .Item("ImportoEntrata") = lvwElenco.Items.Item(riga).SubItems(2).Text
-                        ElseIf lvwElenco.Items.Item(riga).SubItems(3).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(3).Text <> String.Empty Then
-                            .Item("ImportoUscita") = lvwElenco.Items.Item(riga).SubItems(3).Text
                         ElseIf lvwElenco.Items.Item(riga).SubItems(4).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(4).Text <> String.Empty Then
                             .Item("ImportoEntrata") = lvwElenco.Items.Item(riga).SubItems(4).Text
-                        ElseIf lvwElenco.Items.Item(riga).SubItems(5).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(5).Text <> String.Empty Then
-                            .Item("ImportoUscita") = lvwElenco.Items.Item(riga).SubItems(5).Text
                         ElseIf lvwElenco.Items.Item(riga).SubItems(6).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(6).Text <> String.Empty Then
                             .Item("ImportoEntrata") = lvwElenco.Items.Item(riga).SubItems(6).Text
+                        End If
+                        If lvwElenco.Items.Item(riga).SubItems(3).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(3).Text <> String.Empty Then
+                            .Item("ImportoUscita") = lvwElenco.Items.Item(riga).SubItems(3).Text
+                        ElseIf lvwElenco.Items.Item(riga).SubItems(5).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(5).Text <> String.Empty Then
+                            .Item("ImportoUscita") = lvwElenco.Items.Item(riga).SubItems(5).Text
                         ElseIf lvwElenco.Items.Item(riga).SubItems(7).Text <> VALORE_ZERO And lvwElenco.Items.Item(riga).SubItems(7).Text <> String.Empty Then
                             .Item("ImportoUscita") = lvwElenco.Items.Item(riga).SubItems(7).Text
                         End If

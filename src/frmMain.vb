@@ -282,7 +282,7 @@ Public Class frmMain
             If tipoOperazione = "Importa" Then
 
                 ' Verifica quali dati visualizzare
-                Select Case tipoDati.ToUpper
+                Select Case UCase(tipoDati)
 
                     Case "DATI GENERALI AZIENDA"
 
@@ -346,7 +346,7 @@ Public Class frmMain
 
 
                 ' Verifica quali dati visualizzare
-                Select Case tipoDati.ToUpper
+                Select Case UCase(tipoDati)
 
                     Case "DATI GENERALI AZIENDA"
 
@@ -432,7 +432,7 @@ Public Class frmMain
             If tipoOperazione = "Importa" Then
 
                 ' Verifica quali dati visualizzare
-                Select Case tipoDati.ToUpper
+                Select Case UCase(tipoDati)
 
                     Case "DATI GENERALI AZIENDA"
 
@@ -507,7 +507,7 @@ Public Class frmMain
 
 
                 ' Verifica quali dati visualizzare
-                Select Case tipoDati.ToUpper
+                Select Case UCase(tipoDati)
 
                     Case "DATI GENERALI AZIENDA"
 

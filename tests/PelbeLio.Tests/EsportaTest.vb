@@ -59,14 +59,21 @@ Public Class EsportaTest
     End Sub
 
     <Fact>
-    Public Sub PrimaNotaPrendeIlPrimoImportoNonNullo()
+    Public Sub PrimaNotaPrendeIlPrimoImportoNonNulloDiEntrataEDiUscita()
         Dim f As frmMain = Elenca("Esporta", "Prima nota",
             "INSERT INTO PrimaNota (Data, Descrizione, EntrateCassa, UsciteCassa, VersamentiBanca, PrelieviBanca, EntrateVarie, UsciteVarie) VALUES ('20/04/2026', 'Caparra restituita', '0,00', '25,00', '0,00', '0,00', '0,00', '0,00'), ('21/04/2026', 'Versamento', '0,00', '0,00', '40,00', '10,00', '0,00', '0,00')")
         Assert.Equal({"20/04/2026|Caparra restituita|0,00|25,00|0,00|0,00|0,00|0,00", "21/04/2026|Versamento|0,00|0,00|40,00|10,00|0,00|0,00"}, Lista(f))
         Assert.Equal(String.Format(Fatto, 2, 0), Trasferisci(f))
         Assert.Equal({"05/03/2026 00:00:00|Incasso camere|1250,50|", "16/03/2026 00:00:00|Acquisto forniture||320,00",
-                      "20/04/2026 00:00:00|Caparra restituita|0,00|25,00", "21/04/2026 00:00:00|Versamento|40,00|0,00"},
+                      "20/04/2026 00:00:00|Caparra restituita|0,00|25,00", "21/04/2026 00:00:00|Versamento|40,00|10,00"},
                      Gestionale(DataProvider.DataKeys.MovimentiContabili, "Data", "Note", "ImportoEntrata", "ImportoUscita"))
+    End Sub
+
+    <Fact>
+    Public Sub TipoPagamentoEsistenteConservaLaRiBa()
+        Dim f As frmMain = Elenca("Esporta", "Tipo pagamento", "INSERT INTO ModPagamento (Descrizione) VALUES ('Ri.Ba. 30 giorni'), ('Bonifico')")
+        Assert.Equal(String.Format(Fatto, 1, 1), Trasferisci(f))
+        Assert.Equal({"Contanti|False", "Ri.Ba. 30 giorni|True", "Bonifico|False"}, Gestionale(DataProvider.DataKeys.ModalitàPagamento, "Nome", "IsRiBa"))
     End Sub
 
     <Theory>

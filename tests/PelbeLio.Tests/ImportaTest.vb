@@ -14,7 +14,14 @@ Public Class ImportaTest
         Assert.Equal({"Hotel Bellavista S.r.l.|01122334455|Lungarno Vespucci 20|Firenze|FI|50123|055 201020|055 201021|info@bellavista.example.it|www.bellavista.example.it"}, righe)
         Assert.Equal(String.Format(Fatto, 0, 1), Trasferisci(f))
         Assert.Equal(righe, Sql("SELECT RagSoc, Iva, Indirizzo, Città, Prov, Cap, Tel, Fax, Mail, Internet FROM Azienda"))
-        Assert.Equal({IO.File.ReadAllBytes(IO.Path.Combine(Cartella, "Bianco.bmp")).Length.ToString()}, Sql("SELECT length(Immagine) FROM Azienda"))
+        Dim logo As String = IO.Path.Combine(Cartella, "Bianco.bmp")
+        Assert.Equal({IO.File.ReadAllBytes(logo).Length.ToString()}, Sql("SELECT length(Immagine) FROM Azienda"))
+        ' The logo is opened for reading only, so a program that has it open for reading does not stop it.
+        Sql("UPDATE Azienda SET Immagine = NULL")
+        Using lettore As New IO.FileStream(logo, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
+            Assert.Equal(String.Format(Fatto, 0, 1), Trasferisci(f))
+        End Using
+        Assert.Equal({IO.File.ReadAllBytes(logo).Length.ToString()}, Sql("SELECT length(Immagine) FROM Azienda"))
     End Sub
 
     <Fact>
