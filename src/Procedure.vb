@@ -129,8 +129,7 @@ Module Procedure
     Public Function FormattaApici(ByVal val As String) As String
         Try
             If val <> Nothing Then
-                Dim varModif As String = val.Replace("'", "''")
-                Return varModif
+                Return val.Replace("'", "''")
             ElseIf val = "" Then
                 Return ""
             End If
@@ -148,11 +147,8 @@ Module Procedure
     ''' </summary>
     Public Function VerificaEsistenzaCodice(ByVal tabella As String, ByVal cn As OleDbConnection, ByVal cmd As OleDbCommand, ByVal campo As String, ByVal val As String) As Integer
         Try
-            Dim chiusura As Boolean
-
             If cn.State = ConnectionState.Closed Then
                 cn.Open()
-                chiusura = True
             End If
 
             ' The same cmd is reused for every row, so the parameter from the previous call must
@@ -166,8 +162,7 @@ Module Procedure
                 cmd.Parameters.AddWithValue("?", val)
             End If
 
-            Dim i As Integer = CInt(cmd.ExecuteScalar)
-            Return i
+            Return CInt(cmd.ExecuteScalar)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, NOME_PRODOTTO, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -183,18 +178,14 @@ Module Procedure
     ''' </summary>
     Public Function VerificaEsistenzaDescrizione(ByVal tabella As String, ByVal cn As OleDbConnection, ByVal cmd As OleDbCommand, ByVal campo As String, ByVal val As String) As Integer
         Try
-            Dim chiusura As Boolean
-
             If cn.State = ConnectionState.Closed Then
                 cn.Open()
-                chiusura = True
             End If
 
             cmd.CommandText = String.Format("SELECT COUNT(*) FROM {0} WHERE " + campo + " = ?", tabella)
             cmd.Parameters.Clear()
             cmd.Parameters.AddWithValue("?", val)
-            Dim i As Integer = CInt(cmd.ExecuteScalar)
-            Return i
+            Return CInt(cmd.ExecuteScalar)
 
         Catch ex As Exception
             MessageBox.Show(ex.Message, NOME_PRODOTTO, MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -233,7 +224,7 @@ Module Procedure
             tr = cn.BeginTransaction(IsolationLevel.ReadCommitted)
             Dim sql = String.Format("INSERT INTO {0} (Descrizione) VALUES('{1}')", tabella, val)
             Dim cmd As New OleDbCommand(sql, cn, tr)
-            Dim i As Integer = cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
             tr.Commit()
         Catch ex As Exception
             If tr IsNot Nothing Then tr.Rollback()
@@ -251,12 +242,9 @@ Module Procedure
         Dim cn As New OleDbConnection(ConnString)
         Dim sql As String
         Dim cmd As New OleDbCommand(sql, cn)
-        Dim ds As New DataSet
         Dim tr As OleDbTransaction
 
         Try
-            Dim dt As DataTable = ds.Tables.Add(tabella)
-
             ' "", "  " and " " all map to the single-space row, so a blank unit and the
             ' placeholder entries share one row per table.
             If val.Trim = "" Then
@@ -272,7 +260,7 @@ Module Procedure
                 tr = cn.BeginTransaction(IsolationLevel.ReadCommitted)
                 sql = String.Format("INSERT INTO {0} (Descrizione) VALUES('{1}')", tabella, FormattaApici(val))
                 Dim cmd1 As New OleDbCommand(sql, cn, tr)
-                Dim i1 As Integer = cmd1.ExecuteNonQuery()
+                cmd1.ExecuteNonQuery()
                 tr.Commit()
             End If
         Catch ex As Exception
@@ -2268,7 +2256,7 @@ Module Procedure
             cmd.Parameters.AddWithValue("@PrelieviBanca", prelievoBanca)
             cmd.Parameters.AddWithValue("@EntrateVarie", entrateVarie)
             cmd.Parameters.AddWithValue("@UsciteVarie", usciteVarie)
-            Dim i As Integer = cmd.ExecuteNonQuery()
+            cmd.ExecuteNonQuery()
             tr.Commit()
         Catch ex As Exception
             If tr IsNot Nothing Then tr.Rollback()
