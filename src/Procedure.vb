@@ -1828,11 +1828,10 @@ Module Procedure
                 If lvwElenco.Items.Item(riga).Checked Then
                     txt = lvwElenco.Items.Item(riga).Text
 
-                    ' The table name is a literal here; it equals TAB_CATEGORIE_MERCE.
-                    verifica = VerificaEsistenzaDescrizione("CategorieMerce", cn, cmd, "Descrizione", txt)
+                    verifica = VerificaEsistenzaDescrizione(TAB_CATEGORIE_MERCE, cn, cmd, "Descrizione", txt)
                     If verifica = 0 Then
                         aggiunti = aggiunti + 1
-                        InserisciDati("CategorieMerce", lvwElenco.Items.Item(riga).SubItems(0).Text)
+                        InserisciDati(TAB_CATEGORIE_MERCE, lvwElenco.Items.Item(riga).SubItems(0).Text)
                     Else
                         modificati = modificati + 1
                     End If
@@ -2700,7 +2699,7 @@ Module Procedure
                     ' Runs before the article is written, so the unit and the " " entries exist by
                     ' then. Each call opens its own connection, five per checked article.
                     AggiornaTabella(lvwElenco.Items.Item(riga).SubItems(2).Text, TAB_UM)
-                    AggiornaTabella(" ", "CategorieMerce")
+                    AggiornaTabella(" ", TAB_CATEGORIE_MERCE)
                     AggiornaTabella(" ", TAB_MAGAZZINI)
                     AggiornaTabella(" ", TAB_UBICAZIONI)
                     AggiornaTabella(" ", TAB_SCAFFALI)
