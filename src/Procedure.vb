@@ -2244,7 +2244,7 @@ Module Procedure
 
             ' Eight columns and eight "?" marks. Adding a column needs a mark and a parameter at
             ' the same position.
-            Dim sql As String = "INSERT INTO " + tabella + " (" + "Data" + ", " + "Descrizione" + ", " + "EntrateCassa" + ", " + "UsciteCassa" + ", " + "VersamentiBanca" + ", " + "PrelieviBanca" + ", " + "EntrateVarie" + ", " + "UsciteVarie" + ") VALUES (?, ?, ?, ?, ?, ?, ?, ?);"
+            Dim sql As String = "INSERT INTO " + tabella + " (Data, Descrizione, EntrateCassa, UsciteCassa, VersamentiBanca, PrelieviBanca, EntrateVarie, UsciteVarie) VALUES (?, ?, ?, ?, ?, ?, ?, ?);"
 
             Dim cmd As New OleDbCommand(sql, cn, tr)
             cmd.Parameters.AddWithValue("@Data", data)
